@@ -1,3 +1,8 @@
+Option Explicit On
+
+''' <summary>
+''' Program.Main fills these from the SETTSEDATA section before FrmMain opens.
+''' </summary>
 Module GlobalVars
 
     Public myIni As New IniClass
