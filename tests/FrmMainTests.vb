@@ -85,6 +85,19 @@ Public Class FrmMainTests
     End Sub
 
     <Fact>
+    Public Sub SqlServerAccountOfTheRunningUserLoads()
+        TSE_Type = "SQL"
+        TSE_Server = "localhost"
+        TSE_DBName = "kasse"
+        TSE_Auth = "1"
+        Using Frm As New FrmMain
+            Frm.Show()
+            Frm.CmdLoad.PerformClick()
+            Assert.True(Frm.CmdSaveAs.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MissingFileShowsConnectionError()
         TSE_FileName = Path.Combine(Folder, "missing.db")
         Using Frm As New FrmMain
