@@ -15,7 +15,7 @@ Friend Class Answer
         Me.SaveTo = SaveTo
     End Sub
 
-    Public Shared Function While_(Action As Action, Optional SaveTo As String = Nothing) As Answer
+    Public Shared Function During(Action As Action, Optional SaveTo As String = Nothing) As Answer
         Dim Result As New Answer(SaveTo)
         Using Ticks As New Timer With {.Interval = 300}
             AddHandler Ticks.Tick, AddressOf Result.Tick

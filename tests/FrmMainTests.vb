@@ -1,4 +1,3 @@
-Imports System.Diagnostics
 Imports Syrinex.X1.SetTSEData
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -26,7 +25,6 @@ Public Class FrmMainTests
         Directory.Delete(Folder, True)
     End Sub
 
-
     <Fact>
     Public Sub OpensWithResourcesAndCloseRemovesSettings()
         Using Frm As New FrmMain
@@ -51,7 +49,7 @@ Public Class FrmMainTests
             Frm.CmdLoad.PerformClick()
             Assert.True(Frm.CmdSaveAs.Enabled)
             Assert.False(Frm.CmdLoad.Enabled)
-            Dim Answered As Answer = Answer.While_(AddressOf Frm.CmdSaveAs.PerformClick, Saved)
+            Dim Answered As Answer = Answer.During(AddressOf Frm.CmdSaveAs.PerformClick, Saved)
             Assert.Equal("Firma Müller_20261215.tsede", Answered.Suggested)
             Assert.Equal({"Ihre Datenbereitstellung wurde erfolgreich gespeichert."}, Answered.Messages)
             Assert.True(Frm.IsDisposed)
@@ -102,7 +100,7 @@ Public Class FrmMainTests
         TSE_FileName = Path.Combine(Folder, "missing.db")
         Using Frm As New FrmMain
             Frm.Show()
-            Dim Answered As Answer = Answer.While_(AddressOf Frm.CmdLoad.PerformClick)
+            Dim Answered As Answer = Answer.During(AddressOf Frm.CmdLoad.PerformClick)
             Assert.StartsWith("Es konnte keine Verbindung mit der Datenbank hergestellt werden.", Answered.Messages.Single())
             Assert.True(Frm.CmdLoad.Enabled)
             Assert.False(Frm.CmdSaveAs.Enabled)
@@ -114,7 +112,7 @@ Public Class FrmMainTests
         Process.Start(New ProcessStartInfo("sqlite3", """" & TSE_FileName & """ ""DROP TABLE tbKunden""") With {.UseShellExecute = False}).WaitForExit()
         Using Frm As New FrmMain
             Frm.Show()
-            Dim Answered As Answer = Answer.While_(AddressOf Frm.CmdLoad.PerformClick)
+            Dim Answered As Answer = Answer.During(AddressOf Frm.CmdLoad.PerformClick)
             Assert.StartsWith("Die Tabelle 'tbKunden' konnte nicht", Answered.Messages.Single())
             Assert.False(Frm.CmdSaveAs.Enabled)
             Assert.True(Frm.CmdCancel.Enabled)
@@ -126,10 +124,10 @@ Public Class FrmMainTests
         Using Frm As New FrmMain
             Frm.Show()
             Frm.CmdLoad.PerformClick()
-            Dim Answered As Answer = Answer.While_(AddressOf Frm.CmdSaveAs.PerformClick, "/proc/out.tsede")
+            Dim Answered As Answer = Answer.During(AddressOf Frm.CmdSaveAs.PerformClick, "/proc/out.tsede")
             Assert.StartsWith("Es ist ein Fehler beim speichern Ihrer Datei aufgetreten.", Answered.Messages.Single())
             Assert.True(Frm.CmdSaveAs.Enabled)
-            Answered = Answer.While_(AddressOf Frm.CmdSaveAs.PerformClick)
+            Answered = Answer.During(AddressOf Frm.CmdSaveAs.PerformClick)
             Assert.Empty(Answered.Messages)
             Assert.False(Frm.IsDisposed)
             Assert.True(Frm.CmdSaveAs.Enabled)
