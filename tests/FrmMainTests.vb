@@ -18,7 +18,11 @@ Public Class FrmMainTests
         TSE_Type = "Access"
         TSE_FileName = Path.Combine(Folder, "kasse.db")
         TSE_Auth = "0"
-        Process.Start(New ProcessStartInfo("sqlite3", """" & TSE_FileName & """ "".read kasse.sql""") With {.UseShellExecute = False}).WaitForExit()
+        Sqlite(".read kasse.sql")
+    End Sub
+
+    Private Shared Sub Sqlite(Command As String)
+        Process.Start(New ProcessStartInfo("sqlite3", """" & TSE_FileName & """ """ & Command & """") With {.UseShellExecute = False}).WaitForExit()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -109,7 +113,7 @@ Public Class FrmMainTests
 
     <Fact>
     Public Sub MissingTableKeepsSavingDisabled()
-        Process.Start(New ProcessStartInfo("sqlite3", """" & TSE_FileName & """ ""DROP TABLE tbKunden""") With {.UseShellExecute = False}).WaitForExit()
+        Sqlite("DROP TABLE tbKunden")
         Using Frm As New FrmMain
             Frm.Show()
             Dim Answered As Answer = Answer.During(AddressOf Frm.CmdLoad.PerformClick)
