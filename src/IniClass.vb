@@ -5,7 +5,7 @@ Imports System.IO
 Public Class IniClass
 	Public Pfad As String   'Pfad auf die INI-Datei
 
-	Private Declare Ansi Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpSchlüsselName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
+	Private Declare Ansi Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
 	' LPStr passes Nothing as a null pointer, also under Mono; SchlüsselLöschen needs that.
 	Private Declare Ansi Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpString As String, ByVal lpFileName As String) As Integer
 
@@ -35,34 +35,28 @@ Public Class IniClass
 
 	'Wert schreiben
 	Public Sub WertSchreiben(Sektion As String, Schlüssel As String, Wert As String)
-		Dim Ergebnis As Integer
-
 		If Me.Pfad = "" Then Exit Sub
 		' Writing creates a missing file, so only the folder has to exist.
 		If Directory.Exists(Path.GetDirectoryName(Me.Pfad)) = False Then Exit Sub
 
-		Ergebnis = WritePrivateProfileString(Sektion, Schlüssel, Wert, Me.Pfad)
+		WritePrivateProfileString(Sektion, Schlüssel, Wert, Me.Pfad)
 	End Sub
 
 	'Schlüssel löschen
 	Public Sub SchlüsselLöschen(Sektion As String, Schlüssel As String)
-		Dim Ergebnis As Integer
-
 		If Me.Pfad = "" Then Exit Sub
 		If Directory.Exists(Path.GetDirectoryName(Me.Pfad)) = False Then Exit Sub
 
 		' Nothing as the value removes the key.
-		Ergebnis = WritePrivateProfileString(Sektion, Schlüssel, Nothing, Me.Pfad)
+		WritePrivateProfileString(Sektion, Schlüssel, Nothing, Me.Pfad)
 	End Sub
 
 	'Sektion löschen
 	Public Sub SektionLöschen(Sektion As String)
-		Dim Ergebnis As Integer
-
 		If Me.Pfad = "" Then Exit Sub
 		If File.Exists(Me.Pfad) = False Then Exit Sub
 
-		Ergebnis = DeletePrivateProfileSection(Sektion, 0, 0, Me.Pfad)
+		DeletePrivateProfileSection(Sektion, 0, 0, Me.Pfad)
 	End Sub
 
 End Class
