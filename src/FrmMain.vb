@@ -325,13 +325,11 @@ Public Class FrmMain
 
     Private Sub CmdSaveAs_Click(sender As Object, e As EventArgs) Handles CmdSaveAs.Click
 
-        ' Suggested name matches DataSetName plus the extension, for example "A_B.tsede".
-        Dim TmpFileName As String = TSE_DSName & "_" & TSE_DSDate & ".tsede"
-
         Dim TmpSaveFileDialog As New SaveFileDialog
         TmpSaveFileDialog.Title = "Datenbereitstellung speichern"
         TmpSaveFileDialog.Filter = "TSEDE Datei|*.tsede"
-        TmpSaveFileDialog.FileName = TmpFileName
+        ' Suggested name matches DataSetName plus the extension, for example "A_B.tsede".
+        TmpSaveFileDialog.FileName = TSE_DSName & "_" & TSE_DSDate & ".tsede"
 
         ' Cancelling the dialog changes nothing, so saving can be tried again.
         If TmpSaveFileDialog.ShowDialog() = DialogResult.OK Then
